@@ -133,14 +133,15 @@ Public Class FRMColour
             Try
                 ' One icon is read per pass, from index 0 up, until no small icon comes back.
                 If ExtractIconEx(IconLibraryFile, NumberOfIcons, largeIconInIcons, smallIconInIcons, 1) > 0 AndAlso Not smallIconInIcons(0).Equals(IntPtr.Zero) Then
-                    Extractor.Images.Add(Drawing.Icon.FromHandle(smallIconInIcons(0)).Clone)
+                    Extractor.Images.Add(Drawing.Icon.FromHandle(smallIconInIcons(0)))
                 Else
                     Exit Do
                 End If
             Catch ex As Exception
             Finally
-                ' The list keeps a clone, so the native handles from ExtractIconEx can be
-                ' destroyed every pass.
+                ' The list keeps its own clone, so the native handles from ExtractIconEx can be
+                ' destroyed every pass, and are cleared so that a pass that extracts none
+                ' destroys none again.
                 For Each iconArrayIndex As IntPtr In smallIconInIcons
                     If Not iconArrayIndex.Equals(IntPtr.Zero) Then
                         DestroyIcon(iconArrayIndex)
@@ -151,9 +152,12 @@ Public Class FRMColour
                         DestroyIcon(iconArrayIndex)
                     End If
                 Next
+                smallIconInIcons(0) = IntPtr.Zero
+                largeIconInIcons(0) = IntPtr.Zero
             End Try
             NumberOfIcons = NumberOfIcons + 1
         Loop
+        If Me.ListView1.SmallImageList IsNot Nothing Then Me.ListView1.SmallImageList.Dispose()
         Me.ListView1.SmallImageList = Extractor
         Dim totalItems As Integer = Extractor.Images.Count
         NumberOfIcons = 1
@@ -186,11 +190,11 @@ Public Class FRMColour
             End Using
             ' SetAttributes replaces every attribute, leaving only Hidden and System.
             File.SetAttributes(Desktopini, FileAttributes.Hidden Or FileAttributes.System)
-            ' Windows only reads desktop.ini in a folder marked read-only or system. This also
-            ' replaces the folder's other attributes.
-            File.SetAttributes(clArgs(1), FileAttributes.ReadOnly)
+            ' Windows only reads desktop.ini in a folder marked read-only or system. The folder's
+            ' other attributes stay.
+            File.SetAttributes(clArgs(1), File.GetAttributes(clArgs(1)) Or FileAttributes.ReadOnly)
         Catch ex As Exception
-            'QUIET
+            MsgBox("ERROR: " & ex.Message)
         End Try
         Me.Close()
     End Sub

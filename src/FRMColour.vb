@@ -87,10 +87,10 @@ Public Class FRMColour
                             index = index + 1
                         End If
                     End If
-                    ' Decrement runs first, so Max picks the original index and that quote is
-                    ' removed. The index is left one back, so after the increment the shifted-in
-                    ' character is checked next. Examples: "x" becomes x, and a""b becomes a"b.
-                    removeQuotes.Remove(Math.Max(System.Threading.Interlocked.Decrement(index), index + 1), 1)
+                    ' The quote is removed and the index left one back, so after the increment the
+                    ' shifted-in character is checked next. Examples: "x" becomes x, and a""b becomes a"b.
+                    removeQuotes.Remove(index, 1)
+                    index = index - 1
                 End If
                 index = index + 1
             Loop

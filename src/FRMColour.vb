@@ -57,12 +57,12 @@ Public Class FRMColour
 
             If convertCommandLine.Chars(index).Equals(" "c) Then
                 If Not inStringDelimit Then
-                    convertCommandLine.Chars(index) = Microsoft.VisualBasic.ChrW(10)
+                    convertCommandLine.Chars(index) = ControlChars.Lf
                 End If
             End If
         Next index
 
-        CreateArgs = convertCommandLine.ToString.Split(New [Char]() {Microsoft.VisualBasic.ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+        CreateArgs = convertCommandLine.ToString.Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
 
         For index As Integer = 0 To CreateArgs.Length - 1
             CreateArgs.SetValue(ClearQuotes(CStr(CreateArgs.GetValue(index))), index)

@@ -121,7 +121,7 @@ Public Class FRMColour
     End Sub
 
     Public Sub Load_ICL()
-        Dim Extractor As New ImageList()
+        Dim IconList As New ImageList()
         Dim NumberOfIcons As Integer = 0
 
         Dim largeIconInIcons As IntPtr() = {IntPtr.Zero}
@@ -133,7 +133,7 @@ Public Class FRMColour
             Try
                 ' One icon is read per pass, from index 0 up, until no small icon comes back.
                 If ExtractIconEx(IconLibraryFile, NumberOfIcons, largeIconInIcons, smallIconInIcons, 1) > 0 AndAlso Not smallIconInIcons(0).Equals(IntPtr.Zero) Then
-                    Extractor.Images.Add(Drawing.Icon.FromHandle(smallIconInIcons(0)))
+                    IconList.Images.Add(Drawing.Icon.FromHandle(smallIconInIcons(0)))
                 Else
                     Exit Do
                 End If
@@ -142,14 +142,14 @@ Public Class FRMColour
                 ' The list keeps its own clone, so the native handles from ExtractIconEx can be
                 ' destroyed every pass, and are cleared so that a pass that extracts none
                 ' destroys none again.
-                For Each iconArrayIndex As IntPtr In smallIconInIcons
-                    If Not iconArrayIndex.Equals(IntPtr.Zero) Then
-                        DestroyIcon(iconArrayIndex)
+                For Each iconHandle As IntPtr In smallIconInIcons
+                    If Not iconHandle.Equals(IntPtr.Zero) Then
+                        DestroyIcon(iconHandle)
                     End If
                 Next
-                For Each iconArrayIndex As IntPtr In largeIconInIcons
-                    If Not iconArrayIndex.Equals(IntPtr.Zero) Then
-                        DestroyIcon(iconArrayIndex)
+                For Each iconHandle As IntPtr In largeIconInIcons
+                    If Not iconHandle.Equals(IntPtr.Zero) Then
+                        DestroyIcon(iconHandle)
                     End If
                 Next
                 smallIconInIcons(0) = IntPtr.Zero
@@ -158,8 +158,8 @@ Public Class FRMColour
             NumberOfIcons = NumberOfIcons + 1
         Loop
         If Me.ListView1.SmallImageList IsNot Nothing Then Me.ListView1.SmallImageList.Dispose()
-        Me.ListView1.SmallImageList = Extractor
-        Dim totalItems As Integer = Extractor.Images.Count
+        Me.ListView1.SmallImageList = IconList
+        Dim totalItems As Integer = IconList.Images.Count
         NumberOfIcons = 1
         Do While (NumberOfIcons <= totalItems)
             ' Item n uses image n, so an item's index equals the icon's index in the library,
